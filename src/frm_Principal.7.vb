@@ -1,0 +1,62 @@
+' Adds three event-aware control fields and a private five-string record to the main form, where
+' form code can build a record once and read its values back through read-only properties.
+Partial Public Class frm_Principal
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Values are fixed at construction, because only the constructor writes the private fields and
+    ''' no property has a setter.
+    ''' </summary>
+    Private Class SectionRecord
+        ''' <summary>
+        ''' Each argument is stored as given, with no checks, so Nothing or empty strings come back
+        ''' unchanged from the matching property.
+        ''' </summary>
+        Public Sub New(ByVal sFirstValue As String, ByVal sSecondValue As String, ByVal sThirdValue As String, ByVal sFourthValue As String, ByVal sFifthValue As String)
+            _firstValue = sFirstValue
+            _secondValue = sSecondValue
+            _thirdValue = sThirdValue
+            _fourthValue = sFourthValue
+            _fifthValue = sFifthValue
+        End Sub
+
+        Public ReadOnly Property FirstValue() As String
+            Get
+                Return _firstValue
+            End Get
+        End Property
+
+        Public ReadOnly Property SecondValue() As String
+            Get
+                Return _secondValue
+            End Get
+        End Property
+
+        Public ReadOnly Property ThirdValue() As String
+            Get
+                Return _thirdValue
+            End Get
+        End Property
+
+        Public ReadOnly Property FourthValue() As String
+            Get
+                Return _fourthValue
+            End Get
+        End Property
+
+        Public ReadOnly Property FifthValue() As String
+            Get
+                Return _fifthValue
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' These back the five properties in order, and the constructor assigns each of them once.
+        ''' </summary>
+        Private _firstValue As String
+        Private _secondValue As String
+        Private _thirdValue As String
+        Private _fourthValue As String
+        Private _fifthValue As String
+    End Class
+End Class
