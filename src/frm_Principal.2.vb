@@ -1,5 +1,5 @@
 ' Keeps a catalogue of services on a form with a grid and edit fields. The navigation buttons and
-' grid clicks move the grid's current cell to a row's codServ cell, then call MostrarServicio to
+' grid clicks move the grid's current cell to a row's Codigo_de_Servicio cell, then call MostrarServicio to
 ' show that record. While IsEditing and HasChanges are both set, a text change in a tracked field
 ' calls ModoCambios, which shows the fm_boton panel and picks "Update" when no mode is set.
 ' NewRecord and PrepareDelete set the mode to "Insert" or "Delete" instead. SaveCurrentRecord
@@ -60,7 +60,7 @@ Partial Public Class frm_Principal
             ' MostrarServicio runs only after the current cell has moved, so the fields follow the
             ' new row.
             grid_Servicios.ClearSelection()
-            grid_Servicios.CurrentCell = grid_Servicios.Rows(CInt(indice)).Cells("codServ")
+            grid_Servicios.CurrentCell = grid_Servicios.Rows(CInt(indice)).Cells("Codigo_de_Servicio")
             grid_Servicios.Refresh()
 
             MostrarServicio()
@@ -72,7 +72,7 @@ Partial Public Class frm_Principal
         If grid_Servicios.RowCount > 0 Then
 
             grid_Servicios.ClearSelection()
-            grid_Servicios.CurrentCell = grid_Servicios.Rows(grid_Servicios.RowCount - 1).Cells("codServ")
+            grid_Servicios.CurrentCell = grid_Servicios.Rows(grid_Servicios.RowCount - 1).Cells("Codigo_de_Servicio")
             grid_Servicios.Refresh()
 
             MostrarServicio()
@@ -96,7 +96,7 @@ Partial Public Class frm_Principal
             End If
 
             grid_Servicios.ClearSelection()
-            grid_Servicios.CurrentCell = grid_Servicios.Rows(CInt(indice)).Cells("codServ")
+            grid_Servicios.CurrentCell = grid_Servicios.Rows(CInt(indice)).Cells("Codigo_de_Servicio")
             grid_Servicios.Refresh()
 
             MostrarServicio()
@@ -109,7 +109,7 @@ Partial Public Class frm_Principal
         If grid_Servicios.RowCount > 0 Then
 
             grid_Servicios.ClearSelection()
-            grid_Servicios.CurrentCell = grid_Servicios.Rows(0).Cells("codServ")
+            grid_Servicios.CurrentCell = grid_Servicios.Rows(0).Cells("Codigo_de_Servicio")
             grid_Servicios.Refresh()
 
             MostrarServicio()
@@ -129,7 +129,7 @@ Partial Public Class frm_Principal
 
 
         grid_Servicios.ClearSelection()
-        grid_Servicios.CurrentCell = grid_Servicios.Rows(CInt(i)).Cells("codServ")
+        grid_Servicios.CurrentCell = grid_Servicios.Rows(CInt(i)).Cells("Codigo_de_Servicio")
         grid_Servicios.Refresh()
 
         MostrarServicio()
@@ -149,7 +149,7 @@ Partial Public Class frm_Principal
         _currentMode = "Insert"
     End Sub
     ''' <summary>
-    ''' Sets SectionId to the row count plus one, so 7 services give 8. It proposes MAX(Codigo)+1 as
+    ''' Sets SectionId to the row count plus one, so 7 services give 8. It proposes MAX(Codigo_de_Servicio)+1 as
     ''' the code. If that code is already taken, the text becomes the idServicio holding it, and if
     ''' that value is taken too, it counts upward until FindIdByCode returns -1.
     ''' </summary>
@@ -166,7 +166,7 @@ Partial Public Class frm_Principal
             SectionId = 1
         End If
 
-        sql = "SELECT MAX(Codigo) AS Cod FROM Servicios"
+        sql = "SELECT MAX(Codigo_de_Servicio) AS Cod FROM Servicios"
         dtr = _database.ConsultaBD_DataTableReader(sql)
 
         If dtr.Read Then
@@ -203,7 +203,7 @@ Partial Public Class frm_Principal
 
     End Sub
     ''' <summary>
-    ''' Returns the idServicio of a row whose Codigo equals the numeric value of cod, leaving out
+    ''' Returns the idServicio of a row whose Codigo_de_Servicio equals the numeric value of cod, leaving out
     ''' the SectionId row, or -1 if none matches. Val("12x") gives 12, and Str(12) gives " 12" with
     ''' a leading space that the SQL tolerates. String-table text 2027 is appended after the WHERE
     ''' conditions.
@@ -215,7 +215,7 @@ Partial Public Class frm_Principal
 
         cant = -1
 
-        sql = "SELECT idServicio FROM Servicios WHERE Codigo = " & Str(Val(cod)) & " AND idServicio <> " & SectionId & StringTable.ReadString(2027)
+        sql = "SELECT idServicio FROM Servicios WHERE Codigo_de_Servicio = " & Str(Val(cod)) & " AND idServicio <> " & SectionId & StringTable.ReadString(2027)
 
         dtr = _database.ConsultaBD_DataTableReader(sql)
 
@@ -350,9 +350,8 @@ Partial Public Class frm_Principal
                         IsEditing = _colorizer.ObtenerRestriccionModificar(Me.Name)
                     End If
                 Else
-                    ' Shows the result of obtenernomServXCodigo for the conflicting idServicio,
-                    ' which Str passes with a leading space.
-                    MsgBox("El código " & obtenernomServXCodigo(Str(idServicio)), MsgBoxStyle.Information, "Servicio con código repetido")
+                    ' Names the service that already holds the typed code.
+                    MsgBox("El código " & obtenernomServXCodigo(txtcodigo.Text), MsgBoxStyle.Information, "Servicio con código repetido")
 
                 End If
 
@@ -365,7 +364,7 @@ Partial Public Class frm_Principal
 
 
                 Else
-                    MsgBox("El código " & obtenernomServXCodigo(Str(idServicio)), MsgBoxStyle.Information, "Servicio con código repetido")
+                    MsgBox("El código " & obtenernomServXCodigo(txtcodigo.Text), MsgBoxStyle.Information, "Servicio con código repetido")
 
                 End If
 
@@ -392,7 +391,7 @@ Partial Public Class frm_Principal
     End Sub
 
     ''' <summary>
-    ''' Runs only when ValidateFields passes. Both images are copied into "Img Planta" under the
+    ''' Runs only when ValidateFields passes. Both images are copied into "Imagenes_Articulos" under the
     ''' startup folder. On Error Resume Next lets the save go on if a copy fails, for example on an
     ''' empty Tag.
     ''' </summary>
@@ -404,13 +403,13 @@ Partial Public Class frm_Principal
             On Error Resume Next
             Dim rutaImagen As String = CStr(picImagen.Tag)
             Dim nombArchivo As String = Path.GetFileName(rutaImagen)
-            FileCopy(rutaImagen, Application.StartupPath & "\Img Planta\" & nombArchivo)
+            FileCopy(rutaImagen, Path.Combine(Application.StartupPath, "Imagenes_Articulos", nombArchivo))
             On Error GoTo 0
 
             On Error Resume Next
             Dim rutaImagen1 As String = CStr(picImagenTPV.Tag)
             Dim nombArchivo1 As String = Path.GetFileName(rutaImagen1)
-            FileCopy(rutaImagen1, Application.StartupPath & "\Img Planta\" & nombArchivo1)
+            FileCopy(rutaImagen1, Path.Combine(Application.StartupPath, "Imagenes_Articulos", nombArchivo1))
             On Error GoTo 0
 
             ' Builds the values as a comma-separated list of single-quoted items in a fixed column

@@ -1,6 +1,6 @@
 ' Namespace Servicios: code for the services maintenance form. The touch section panels are built
 ' from Servicios_Familias rows. A click on a main panel filters the services grid through
-' ServicesBindingSource by id_Grupo. A click on a maintenance panel only records the chosen
+' ServicesBindingSource by Seccion. A click on a maintenance panel only records the chosen
 ' section in lblSeccionSeleccionada. Search and recover dialogs return "<>" or a code and
 ' description, which are then located in the grid before MostrarServicio shows the service. Edit
 ' handlers share IsEditing and HasChanges, and call ModoCambios only when both are set.
@@ -9,7 +9,7 @@ Partial Public Class frm_Principal
 
     ''' <summary>
     ''' Returns False when TextoABuscar is empty or the grid has no rows, even if TextoABuscar2 is
-    ''' filled. Otherwise it either matches whole values in columns 1 and 0, or does a
+    ''' filled. Otherwise it either matches whole values in the code and name columns, or does a
     ''' case-insensitive prefix match in a named column.
     ''' </summary>
     Public Function BuscarEnGrid(TextoABuscar As String, TextoABuscar2 As String, Columna As String, Columna2 As String, ByRef grid As DataGridView) As Boolean
@@ -32,10 +32,10 @@ Partial Public Class frm_Principal
         'DataGridViewRow a una IEnumerable(Of DataGridViewRow)
         If Columna = String.Empty Then
             ' The double From pairs each row with each of its cells, so a matching row appears
-            ' once per cell. The test only reads Cells(1) against TextoABuscar and Cells(0)
+            ' once per cell. The test only reads the code against TextoABuscar and the name
             ' against TextoABuscar2, upper-cased on both sides.
             Dim Celdas = From R In grid.Rows.Cast(Of DataGridViewRow)(), C In R.Cells.Cast(Of DataGridViewCell)()
-                         Where R.Cells(1).Value.ToString.ToUpper() = TextoABuscar.ToUpper() Or R.Cells(0).Value.ToString.ToUpper() = TextoABuscar2.ToUpper()
+                         Where R.Cells("Codigo_de_Servicio").Value.ToString.ToUpper() = TextoABuscar.ToUpper() Or R.Cells("Nombre_de_Servicio").Value.ToString.ToUpper() = TextoABuscar2.ToUpper()
 
             'La búsqueda puede devolver más de una fila, por lo que agrupamos las filas
             'En una colección IEnumerable(Of DataGridViewRow).
@@ -45,10 +45,10 @@ Partial Public Class frm_Principal
             Dim Resultado = From celda In Celdas Select celda.R
 
 
-            ' Only the first matching row is selected. In this branch existeTexto is left False,
-            ' so the function returns False whether or not a row was found.
+            ' Only the first matching row is made current. In this branch existeTexto is left
+            ' False, so the function returns False whether or not a row was found.
             If Resultado.Any Then
-                grid.Rows(Resultado.FirstOrDefault.Index).Selected = True
+                grid.CurrentCell = grid.Rows(Resultado.FirstOrDefault.Index).Cells("Codigo_de_Servicio")
             End If
         Else
 
@@ -76,7 +76,7 @@ Partial Public Class frm_Principal
                 'Limpiamos la selección actual si hubiera.
                 grid.ClearSelection()
                 'Devolvemos el control al DataGrid
-                grid.CurrentCell = grid_Servicios.Rows(Resultado.FirstOrDefault.Index).Cells(1)
+                grid.CurrentCell = grid_Servicios.Rows(Resultado.FirstOrDefault.Index).Cells("Codigo_de_Servicio")
 
                 grid.Refresh()
                 existeTexto = True
@@ -115,13 +115,13 @@ Partial Public Class frm_Principal
 
 
     Private Sub SaveServiceData()
-        ' The DELETE text targets ID -1. It is handed to Update_BD_Local with the section's WHERE
-        ' clause, and the services grid is reloaded before MostrarServicio so the display matches
-        ' the stored data.
-        Dim sqlClausule As String = "DELETE FROM Servicios_Familias WHERE ID =" & -1 & ";"
+        ' The DELETE text targets the current service (idServicio = SectionId). It is handed to
+        ' Update_BD_Local with the same WHERE clause, which keeps a copy for Recuperar, and the
+        ' services grid is reloaded before MostrarServicio so the display matches the stored data.
+        Dim sqlClausule As String = "DELETE FROM Servicios WHERE idServicio = " & SectionId & ";"
 
 
-        _database.Update_BD_Local("Servicios_Familias", sqlClausule, ServiceCode, IsLocalMode, " WHERE ID = " & SectionId, True, 17, "", "", RecordVersion)
+        _database.Update_BD_Local("Servicios", sqlClausule, ServiceCode, IsLocalMode, " WHERE idServicio = " & SectionId, True, 17, "", "", RecordVersion)
         Me.cargarGridServicios()
         MostrarServicio()
 
@@ -312,7 +312,7 @@ Partial Public Class frm_Principal
             Dim oFila As SectionRecord
 
             oFila = CType(Panel.Valor, SectionRecord)
-            ' FirstValue is put directly into the id_Grupo filter expression, so it must be text
+            ' FirstValue is put directly into the Seccion filter expression, so it must be text
             ' that the filter can compare with that column.
             sqlSeccionSeleccionada = oFila.FirstValue
 
@@ -380,9 +380,9 @@ Partial Public Class frm_Principal
         Try
             Dim Filter As String = String.Empty
             If seccion <> "<>" Then
-                ' For example, section "3" gives the filter "id_Grupo=3", while "<>" leaves an
+                ' For example, section "3" gives the filter "Seccion=3", while "<>" leaves an
                 ' empty filter, which shows all rows.
-                Filter = "id_Grupo=" + seccion
+                Filter = "Seccion=" + seccion
             End If
             BindingSource.Filter = Filter
             DataGridView.DataSource = BindingSource.DataSource
@@ -472,11 +472,11 @@ Partial Public Class frm_Principal
         ' number is placed into the SQL text.
         If Not Long.TryParse(codigo, codigoNumerico) Then Return nombre
 
-        tr = _database.ConsultaBD_DataTableReader("SELECT * FROM Servicios WHERE Servicios.codigo=" & codigoNumerico)
+        tr = _database.ConsultaBD_DataTableReader("SELECT * FROM Servicios WHERE Servicios.Codigo_de_Servicio=" & codigoNumerico)
 
-        ' Only the first row's nombre is read. If there is no matching row, the result stays "".
+        ' Only the first row's Nombre_de_Servicio is read. If there is no matching row, the result stays "".
         If tr.Read Then
-            nombre = tr("nombre")
+            nombre = tr("Nombre_de_Servicio")
         End If
 
         Return nombre

@@ -174,7 +174,7 @@ Partial Public Class frm_Principal
         ' The LEFT JOINs keep services with no Cajas or Secciones row, with nulls in the joined
         ' columns. A service with several Cajas rows appears once per row. Rows are ordered by
         ' name.
-        Dim SelectSql As String = "SELECT Servicios.Codigo_de_Servicio,Servicios.Nombre_de_Servicio,Servicios.Precio_de_Servicio,Servicios.Seccion,Secciones.Nombre_de_Seccion,Servicios.Bloqueada,Servicios.Categoria_descuento,Servicios.Color,Servicios.Codigo_PLU,Servicios.Impuesto,Servicios.Margen,Servicios.Impuesto_porcentaje,Servicios.Margen_porcentaje,Servicios.Precio_sin_impuesto,Servicios.Duracion,Servicios.Mostrar_en_caja,Cajas.Seccion_de_la_caja,Servicios.Impuesto_porcentaje,Servicios.Imagen,Servicios.Posicion_imagen,Servicios.Precio_de_servicio_2,Servicios.Fecha_del_ultimo_precio FROM (Servicios LEFT JOIN Cajas ON Servicios.Codigo_de_Servicio = Cajas.Codigo_de_Servicio) LEFT JOIN Secciones ON Servicios.Seccion = Secciones.Codigo_de_Seccion ORDER BY Servicios.Nombre_de_Servicio"
+        Dim SelectSql As String = "SELECT Servicios.idServicio,Servicios.Codigo_de_Servicio,Servicios.Nombre_de_Servicio,Servicios.Precio_de_Servicio,Servicios.Seccion,Secciones.Nombre_de_Seccion,Servicios.Bloqueada,Servicios.Categoria_descuento,Servicios.Color,Servicios.Codigo_PLU,Servicios.Impuesto,Servicios.Margen,Servicios.Impuesto_porcentaje,Servicios.Margen_porcentaje,Servicios.Precio_sin_impuesto,Servicios.Duracion,Servicios.Mostrar_en_caja,Cajas.Seccion_de_la_caja,Servicios.Impuesto_porcentaje_2,Servicios.Imagen,Servicios.Posicion_imagen,Servicios.Precio_de_servicio_2,Servicios.Fecha_del_ultimo_precio,Servicios.observaciones FROM (Servicios LEFT JOIN Cajas ON Servicios.Codigo_de_Servicio = Cajas.Codigo_de_Servicio) LEFT JOIN Secciones ON Servicios.Seccion = Secciones.Codigo_de_Seccion ORDER BY Servicios.Nombre_de_Servicio"
         Dim comandoSql As New OleDb.OleDbDataAdapter(SelectSql, Connection)
         ' Reset drops the previous table and schema, so a reload replaces the rows instead of
         ' adding to them.
@@ -212,7 +212,7 @@ Partial Public Class frm_Principal
         End If
         With grid_Servicios.Rows(cont)
 
-            SectionId = .Cells("codigo_de_servicio").Value
+            SectionId = .Cells("idServicio").Value
 
             txtcodigo.Text = IIf(IsDBNull(.Cells("codigo_de_servicio").Value), "", .Cells("codigo_de_servicio").Value)
             txtnombre.Text = IIf(IsDBNull(.Cells("nombre_de_servicio").Value), "", .Cells("nombre_de_servicio").Value)
@@ -252,8 +252,8 @@ Partial Public Class frm_Principal
                     On Error Resume Next
                     ' The image file is looked up in the Imagenes_Articulos folder under the
                     ' application's startup path.
-                    picImagenTPV.Load(System.Windows.Forms.Application.StartupPath & "\Imagenes_Articulos\" & .Cells("Imagen").Value.ToString)
-                    picImagenTPV.Tag = System.Windows.Forms.Application.StartupPath & "\Imagenes_Articulos\" & .Cells("Imagen").Value.ToString
+                    picImagenTPV.Load(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "Imagenes_Articulos", .Cells("Imagen").Value.ToString))
+                    picImagenTPV.Tag = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "Imagenes_Articulos", .Cells("Imagen").Value.ToString)
                     lblFoto.Visible = False
                     On Error GoTo 0
                 End If
