@@ -219,9 +219,9 @@ Partial Public Class frm_Principal
             ' With DecimalDigits 2, a price of 12.5 shows as "12.50" and a null shows as "0.00".
             txtPrecio.Text = FormatNumber(IIf(IsDBNull(.Cells("precio_de_servicio").Value), "0", .Cells("precio_de_servicio").Value), DecimalDigits)
             lblSeccionSeleccionada.Text = If(IsDBNull(.Cells("Seccion").Value), "No Asignado", QueryValue(.Cells("Seccion").Value))
-            ' The Tag keeps the raw section code, or "0" when none is assigned, while the label
-            ' shows text.
-            lblSeccionSeleccionada.Tag = IIf(IsDBNull(.Cells("Seccion").Value), "0", .Cells("Seccion").Value)
+            ' The Tag keeps the section code as text, as the section pick does, or "0" when none
+            ' is assigned, while the label shows text.
+            lblSeccionSeleccionada.Tag = IIf(IsDBNull(.Cells("Seccion").Value), "0", CStr(.Cells("Seccion").Value))
             txtImpuesto.Text = FormatNumber(IIf(IsDBNull(.Cells("Impuesto_porcentaje").Value), "0", .Cells("Impuesto_porcentaje").Value), DecimalDigits)
             txtMargen.Text = FormatNumber(IIf(IsDBNull(.Cells("Margen_porcentaje").Value), "0", .Cells("Margen_porcentaje").Value), DecimalDigits)
             txtDuracion.Text = IIf(IsDBNull(.Cells("Duracion").Value), "0", .Cells("Duracion").Value)
