@@ -29,6 +29,7 @@ Public Module Ayudas
 
     Public Function Abrir(pasos As Action(Of Servicios.frm_Principal), Optional idioma As String = "") As Servicios.frm_Principal
         CrearBD()
+        Iniciar()
         Dim conexion As New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & BD)
         Dim formulario = Servicios.frm_Principal.Instance(conexion, "DISCO1", "PROC1", New Utilidades.Redimensionar(conexion, "", ""), idioma)
         Return Mostrar(formulario, pasos)
@@ -43,7 +44,6 @@ Public Module Ayudas
                                             fallo = ex
                                         End Try
                                     End Sub
-        Iniciar()
         formulario.Show()
         If Not formulario.IsDisposed Then formulario.Close()
         If fallo IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(fallo).Throw()
@@ -55,7 +55,7 @@ Public Module Ayudas
         _respuestas.Enqueue(respuesta)
     End Sub
 
-    Private Sub Iniciar()
+    Public Sub Iniciar()
         Vistos.Clear()
         _respuestas.Clear()
         If _reloj Is Nothing Then
@@ -69,7 +69,12 @@ Public Module Ayudas
         Dim dialogo As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not Vistos.Contains(Huella(f)))
         If dialogo Is Nothing Then Return
         Vistos.Add(Huella(dialogo))
-        If _respuestas.Count > 0 Then _respuestas.Dequeue()(dialogo) Else dialogo.Close()
+        Try
+            If _respuestas.Count > 0 Then _respuestas.Dequeue()(dialogo) Else dialogo.Close()
+        Catch ex As Exception
+            Vistos.Add(ex.ToString())
+            dialogo.Close()
+        End Try
     End Sub
 
     ' The dialog's type and its message (a Mono message box draws its text itself).

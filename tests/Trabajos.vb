@@ -120,10 +120,6 @@ Public Class Trabajos
 
     <Test>
     Public Sub ColorFotoYPosicion()
-        Dim foto As String = Path.Combine(Path.GetTempPath(), "foto_prueba.png")
-        Using imagen As New Bitmap(4, 4)
-            imagen.Save(foto, Imaging.ImageFormat.Png)
-        End Using
         Abrir(Sub(f)
                   Responder(Sub(d) d.DialogResult = DialogResult.OK)
                   Pulsar(f, "picImagen")
@@ -134,11 +130,12 @@ Public Class Trabajos
                   Pulsar(f, "bt_botonAnt")
                   Pulsar(f, "bt_botonAnt")
                   Assert.IsFalse(Control(f, "bt_botonAnt").Visible)
+                  f.ObtenerFoto()
                   Pulsar(f, "cmdAceptar")
                   Pulsar(f, "cmdQuitarImagen")
                   Assert.AreEqual("", CStr(Control(f, "picImagenTPV").Tag))
               End Sub)
-        Assert.AreEqual("0", Sqlite("SELECT Posicion_imagen FROM Servicios WHERE idServicio = 2"))
+        Assert.AreEqual("0|", Sqlite("SELECT Posicion_imagen, Imagen FROM Servicios WHERE idServicio = 2"))
     End Sub
 
     <Test>
