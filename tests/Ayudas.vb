@@ -27,8 +27,9 @@ Public Module Ayudas
         End Using
     End Function
 
-    Public Function Abrir(pasos As Action(Of Servicios.frm_Principal), Optional idioma As String = "") As Servicios.frm_Principal
+    Public Function Abrir(pasos As Action(Of Servicios.frm_Principal), Optional idioma As String = "", Optional preparar As String = "") As Servicios.frm_Principal
         CrearBD()
+        If preparar <> "" Then Sqlite(preparar)
         Iniciar()
         Dim conexion As New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & BD)
         Dim formulario = Servicios.frm_Principal.Instance(conexion, "DISCO1", "PROC1", New Utilidades.Redimensionar(conexion, "", ""), idioma)
