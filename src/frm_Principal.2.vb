@@ -149,7 +149,7 @@ Partial Public Class frm_Principal
         _currentMode = "Insert"
     End Sub
     ''' <summary>
-    ''' Sets SectionId to the row count plus one, so 7 services give 8. It proposes MAX(Codigo_de_Servicio)+1 as
+    ''' Sets SectionId to the highest idServicio plus one (1 on an empty table). It proposes MAX(Codigo_de_Servicio)+1 as
     ''' the code. If that code is already taken, the text becomes the idServicio holding it, and if
     ''' that value is taken too, it counts upward until FindIdByCode returns -1.
     ''' </summary>
@@ -157,7 +157,7 @@ Partial Public Class frm_Principal
         Dim sql As String
         Dim dtr As DataTableReader
 
-        sql = "SELECT COUNT(*) AS Cant FROM Servicios"
+        sql = "SELECT MAX(idServicio) AS Cant FROM Servicios"
         dtr = _database.ConsultaBD_DataTableReader(sql)
 
         If dtr.Read Then
