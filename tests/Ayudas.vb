@@ -84,6 +84,14 @@ Public Module Ayudas
         Return f.GetType().Name & ":" & If(campo Is Nothing, f.Text, CStr(campo.GetValue(f))) & "#" & f.GetHashCode()
     End Function
 
+    ' Answers Mono's file dialog: the FileDialog its form holds takes the path in its name box, then Open.
+    Public Sub ElegirArchivo(d As Form, ruta As String)
+        Dim dialogo As FileDialog = d.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Select(Function(c) c.GetValue(d)).OfType(Of FileDialog)().First()
+        Dim campo = Function(nombre As String) CType(GetType(FileDialog).GetField(nombre, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialogo), Control)
+        campo("fileNameComboBox").Text = ruta
+        CType(campo("openSaveButton"), Button).PerformClick()
+    End Sub
+
     Public Function Control(f As Form, nombre As String) As Control
         Return f.Controls.Find(nombre, True).Single()
     End Function

@@ -1,5 +1,5 @@
-' The rules the jobs rest on: the proposed code, the decimals setting, the grid search and the key
-' filters of the numeric fields.
+' The rules the jobs rest on: the proposed code, a new id after a delete, the decimals setting, the
+' grid search and the key filters of the numeric fields.
 Imports Servicios
 
 <TestFixture>
@@ -12,6 +12,23 @@ Public Class Reglas
                   Pulsar(f, "cmdNuevo")
                   Assert.AreEqual("1", Texto(f, "txtcodigo"))
               End Sub, , "DELETE FROM Servicios")
+    End Sub
+
+    <Test>
+    Public Sub TrasEliminarElNuevoServicioNoPisaAOtro()
+        Abrir(Sub(f)
+                  Pulsar(f, "cmdEliminar")
+                  Pulsar(f, "cmdAceptar")
+                  Pulsar(f, "cmdNuevo")
+                  Control(f, "txtnombre").Text = "Peinado"
+                  Control(f, "txtPrecio").Text = "20"
+                  Pulsar(f, "cmdAceptar")
+                  Assert.AreEqual("Peinado", Texto(f, "txtnombre"))
+                  Control(f, "txtPrecio").Text = "22"
+                  Pulsar(f, "cmdAceptar")
+              End Sub)
+        Assert.AreEqual("1|Corte señora|18.5,3|Tinte|35.0,4|Limpieza facial|40.0,5|Depilación piernas|25.75,6|Manicura|15.0,7|Peinado|22.0",
+                        Sqlite("SELECT group_concat(idServicio || '|' || Nombre_de_Servicio || '|' || Precio_de_Servicio) FROM (SELECT * FROM Servicios ORDER BY idServicio)"))
     End Sub
 
     <Test>

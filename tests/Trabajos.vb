@@ -15,6 +15,21 @@ Public Class Trabajos
     End Sub
 
     <Test>
+    Public Sub AbrirSoloLeeDatosYPideLaBase()
+        Dim datos As String = Path.Combine(Application.StartupPath, "Datos.mdb")
+        Try
+            File.Copy(CrearBD(), datos, True)
+            Dim elegida As String = CrearBD()
+            Sqlite("DELETE FROM Servicios WHERE idServicio <> 4")
+            Iniciar()
+            Responder(Sub(d) ElegirArchivo(d, elegida))
+            Mostrar(New frm_Principal(), Sub(f) CollectionAssert.AreEqual({"Limpieza facial"}, Nombres(f)))
+        Finally
+            File.Delete(datos)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub LaLicenciaRechazadaAvisaYCierra()
         Dim f = Abrir(Sub(x)
                       End Sub)
@@ -22,6 +37,16 @@ Public Class Trabajos
         Assert.IsTrue(f.IsDisposed)
         Assert.AreNotSame(f, Abrir(Sub(x)
                                    End Sub))
+    End Sub
+
+    <Test>
+    Public Sub SalirCierraElFormulario()
+        Abrir(Sub(f)
+                  Dim cerrado As Boolean = False
+                  AddHandler f.FormClosing, Sub() cerrado = True
+                  Pulsar(f, "cmd_Salir")
+                  Assert.IsTrue(cerrado)
+              End Sub)
     End Sub
 
     <Test>
