@@ -9,7 +9,7 @@ CREATE TABLE Servicios_Eliminados AS SELECT * FROM Servicios WHERE 0;
 CREATE TABLE Cajas (Codigo_de_Servicio INTEGER, Seccion_de_la_caja INTEGER);
 CREATE TABLE Secciones (Codigo_de_Seccion INTEGER, Nombre_de_Seccion TEXT);
 CREATE TABLE Servicios_Familias (ID INTEGER, Seccion INTEGER, Posicion INTEGER, Imagen TEXT, Color TEXT, Nombre TEXT, Descripcion TEXT);
-CREATE TABLE Configuracion (Modificar_Dis_Hijos INTEGER, Mostrar_Huerfanos INTEGER, Tipo_de_Impuesto INTEGER);
+CREATE TABLE Configuracion (Modificar_Dis_Hijos INTEGER, Mostrar_Huerfanos INTEGER);
 CREATE TABLE PARAMETROS (Decimales_Precio INTEGER, ver_segundo_impuesto BOOLEAN, Margen_AutoCalculo INTEGER, Margen_Auto TEXT,
   ImagenFondo TEXT, ImagenCaja TEXT, Color_Ventana TEXT);
 CREATE TABLE Clientes (Codigo_de_Cliente INTEGER, NIF TEXT);
@@ -29,7 +29,7 @@ INSERT INTO Servicios (idServicio, Codigo_de_Servicio, Nombre_de_Servicio, Secci
   (5, 5, 'Depilación piernas', 2, 35, 25.75, 21, 0, 40, 0, 1, '', '', '', ''),
   (6, 6, 'Manicura', 3, 25, 15, 21, 0, 30, -1, 0, '', '', '', '');
 INSERT INTO Cajas VALUES (1, 1), (2, 1), (3, 1), (4, 2), (5, 2), (6, 3);
-INSERT INTO Configuracion VALUES (0, 0, 2);
+INSERT INTO Configuracion VALUES (0, 0);
 INSERT INTO PARAMETROS VALUES (2, 1, 0, '', '', '', '');
 INSERT INTO Clientes VALUES (1, 'DISCO1PROC1');
 INSERT INTO Empresa VALUES ('');

@@ -153,11 +153,11 @@ Partial Public Class frm_Principal
             ' Any nonzero value means True, so 0 gives False and 1 or -1 gives True.
             _isNewRecord = IIf(drTodos("Modificar_Dis_Hijos") = 0, False, True)
             _isEditing = IIf(drTodos("Mostrar_Huerfanos") = 0, False, True)
-            ' A null value gives zero decimals, so prices display as whole numbers.
-            DecimalDigits = IIf(IsDBNull(drTodos("Tipo_de_Impuesto")), 0, drTodos("Tipo_de_Impuesto"))
         End If
         drTodos = _database.ConsultaBD_DataTableReader("SELECT Decimales_Precio,ver_segundo_impuesto,Margen_AutoCalculo,Margen_Auto,ImagenFondo,ImagenCaja,Color_Ventana FROM PARAMETROS")
         If drTodos.Read() Then
+            ' A null value gives zero decimals, so prices display as whole numbers.
+            DecimalDigits = IIf(IsDBNull(drTodos("Decimales_Precio")), 0, drTodos("Decimales_Precio"))
             _isLanguageChanging = drTodos("ver_segundo_impuesto")
             _selectedCode = IIf(IsDBNull(drTodos("Margen_Auto")), "", drTodos("Margen_Auto"))
         End If

@@ -32,8 +32,8 @@ Public Class Reglas
     End Sub
 
     <Test>
-    Public Sub SinDecimalesEnConfiguracionLosPreciosSonEnteros()
-        Abrir(Sub(f) Assert.AreEqual("12", Texto(f, "txtPrecio")), , "UPDATE Configuracion SET Tipo_de_Impuesto = NULL")
+    Public Sub SinDecimalesEnParametrosLosPreciosSonEnteros()
+        Abrir(Sub(f) Assert.AreEqual("12", Texto(f, "txtPrecio")), , "UPDATE PARAMETROS SET Decimales_Precio = NULL")
     End Sub
 
     <Test>
