@@ -117,9 +117,11 @@ Partial Public Class frm_Principal
     End Sub
 
     ''' <summary>
-    ''' A click on the column header gives RowIndex -1, and that is mapped to row 0.
+    ''' A click on the column header gives RowIndex -1, and that is mapped to row 0. With no rows
+    ''' the click does nothing.
     ''' </summary>
     Private Sub GridCellClick(sender As Object, e As DataGridViewCellEventArgs) Handles grid_Servicios.CellClick
+        If grid_Servicios.RowCount = 0 Then Exit Sub
         Dim i As Long
         i = e.RowIndex
 
@@ -233,7 +235,7 @@ Partial Public Class frm_Principal
 
     ''' <summary>
     ''' Resets the fields to new-record defaults: zeros, show at the till checked, position 0, and
-    ''' an empty image Tag.
+    ''' no colour or till image.
     ''' </summary>
     Private Sub ClearFields()
         txtnombre.Text = ""
@@ -245,6 +247,8 @@ Partial Public Class frm_Principal
         txtSegundoImpuesto.Text = "0"
         picImagen.BackColor = Color.Transparent
         picImagen.Tag = ""
+        picImagenTPV.Image = Nothing
+        picImagenTPV.Tag = ""
         chMostrarEnCaja.Checked = True
         lblPos.Text = 0
 

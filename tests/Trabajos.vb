@@ -91,8 +91,8 @@ Public Class Trabajos
                   Assert.AreEqual(7, Rejilla(f).RowCount)
                   Assert.AreEqual("Peinado", Texto(f, "txtnombre"))
                   Assert.IsFalse(Control(f, "fm_boton").Visible)
-              End Sub)
-        Assert.AreEqual("7|Peinado|20.0", Sqlite("SELECT idServicio, Nombre_de_Servicio, Precio_de_Servicio FROM Servicios WHERE Codigo_de_Servicio = 7"))
+              End Sub, , "UPDATE Servicios SET Imagen = 'corte.png' WHERE idServicio = 2")
+        Assert.AreEqual("7|Peinado|20.0|", Sqlite("SELECT idServicio, Nombre_de_Servicio, Precio_de_Servicio, Imagen FROM Servicios WHERE Codigo_de_Servicio = 7"))
     End Sub
 
     <Test>
