@@ -150,6 +150,7 @@ Partial Class frm_Principal
                     Try
                         Connection.Open()
                     Catch exApertura As Exception
+                        System.Windows.Forms.MessageBox.Show(Resources.StringTable.ReadString(3949) & exApertura.Message)
                     End Try
                 End If
             Catch ex As Exception

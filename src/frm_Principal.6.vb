@@ -21,14 +21,17 @@ Partial Class frm_Principal
         Dim objConexionBD As New Utilidades.ConexionBD(conexion)
         Dim Rs As System.Data.DataTableReader
 
-        Rs = objConexionBD.ConsultaBD_DataTableReader("SELECT disco,procesador from salud ")
-        If Rs.Read Then
-            ' CStr on a DBNull column value throws an InvalidCastException, so a null disco or
-            ' procesador makes the call fail.
-            disco = CStr(Rs("disco"))
-            procesador = CStr(Rs("procesador"))
-        End If
-        conexion.Close()
+        Try
+            Rs = objConexionBD.ConsultaBD_DataTableReader("SELECT disco,procesador from salud ")
+            If Rs.Read Then
+                ' CStr on a DBNull column value throws an InvalidCastException, so a null disco or
+                ' procesador makes the call fail, after the connection is closed.
+                disco = CStr(Rs("disco"))
+                procesador = CStr(Rs("procesador"))
+            End If
+        Finally
+            conexion.Close()
+        End Try
     End Sub
 
 End Class
