@@ -1,7 +1,5 @@
-' Declares the service catalogue maintenance screen's controls as WithEvents fields, so their
-' events can be wired with Handles clauses. It also adds one helper that opens a local Access
-' database, reads the stored disk and processor identifiers, and hands them back through ByRef
-' parameters.
+' One helper that opens the local Access database Datos.mdb, reads the stored disk and processor
+' identifiers, and hands them back through ByRef parameters.
 Partial Class frm_Principal
     Inherits System.Windows.Forms.Form
 

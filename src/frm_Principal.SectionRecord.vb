@@ -1,5 +1,5 @@
-' Adds three event-aware control fields and a private five-string record to the main form, where
-' form code can build a record once and read its values back through read-only properties.
+' A private five-string record of the main form, which holds one Servicios_Familias row for a
+' section button; form code builds it once and reads its values back through read-only properties.
 Partial Public Class frm_Principal
     Inherits System.Windows.Forms.Form
 
