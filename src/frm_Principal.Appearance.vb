@@ -138,13 +138,13 @@ Partial Public Class frm_Principal
         If _imagesPath <> "" Then
 
 
-            ' HasChanges is cleared while texts are replaced and set to True afterwards, whatever
+            ' TrackChanges is cleared while texts are replaced and set to True afterwards, whatever
             ' its value was before the call.
-            HasChanges = False
+            TrackChanges = False
             ' A new Idiomas instance is created on every call.
             _languages = New Utilidades.Idiomas
             _languages.TraducirFormulario(Connection, Me)
-            HasChanges = True
+            TrackChanges = True
 
         End If
     End Sub

@@ -1,11 +1,11 @@
 ' Keeps a catalogue of services on a form with a grid and edit fields. The navigation buttons and
 ' grid clicks move the grid's current cell to a row's Codigo_de_Servicio cell, then call MostrarServicio to
-' show that record. While IsEditing and HasChanges are both set, a text change in a tracked field
+' show that record. While CanEdit and TrackChanges are both set, a text change in a tracked field
 ' calls ModoCambios, which shows the fm_boton panel and picks "Update" when no mode is set.
 ' NewRecord and PrepareDelete set the mode to "Insert" or "Delete" instead. SaveCurrentRecord
 ' branches on _currentMode: for Insert and Update it first checks through FindIdByCode that no
 ' other record uses the code, then guardar_datos writes the row, reloads the grid and reselects
-' the saved row by SectionId.
+' the saved row by ServiceId.
 Imports Utilidades.ConexionBD
 Imports System.Data
 Imports System.Data.OleDb
@@ -141,7 +141,7 @@ Partial Public Class frm_Principal
     ''' ClearFields runs before ComputeNextCode so that the computed code replaces the "0" default.
     ''' </summary>
     Private Sub NewRecord(sender As Object, e As EventArgs) Handles cmdNuevo.Click
-        IsEditing = True
+        CanEdit = True
         lblMensajeEliminar.Visible = False
         ClearFields()
 
@@ -151,7 +151,7 @@ Partial Public Class frm_Principal
         _currentMode = "Insert"
     End Sub
     ''' <summary>
-    ''' Sets SectionId to the highest idServicio plus one (1 on an empty table). It proposes MAX(Codigo_de_Servicio)+1 as
+    ''' Sets ServiceId to the highest idServicio plus one (1 on an empty table). It proposes MAX(Codigo_de_Servicio)+1 as
     ''' the code. If that code is already taken, the text becomes the idServicio holding it, and if
     ''' that value is taken too, it counts upward until FindIdByCode returns -1.
     ''' </summary>
@@ -163,9 +163,9 @@ Partial Public Class frm_Principal
         dtr = _database.ConsultaBD_DataTableReader(sql)
 
         If dtr.Read Then
-            SectionId = Long.Parse(IIf(IsDBNull(dtr("Cant")), 0, dtr("Cant"))) + 1
+            ServiceId = Long.Parse(IIf(IsDBNull(dtr("Cant")), 0, dtr("Cant"))) + 1
         Else
-            SectionId = 1
+            ServiceId = 1
         End If
 
         sql = "SELECT MAX(Codigo_de_Servicio) AS Cod FROM Servicios"
@@ -206,7 +206,7 @@ Partial Public Class frm_Principal
     End Sub
     ''' <summary>
     ''' Returns the idServicio of a row whose Codigo_de_Servicio equals the numeric value of cod, leaving out
-    ''' the SectionId row, or -1 if none matches. Val("12x") gives 12, and Str(12) gives " 12" with
+    ''' the ServiceId row, or -1 if none matches. Val("12x") gives 12, and Str(12) gives " 12" with
     ''' a leading space that the SQL tolerates. String-table text 2027 is appended after the WHERE
     ''' conditions.
     ''' </summary>
@@ -217,7 +217,7 @@ Partial Public Class frm_Principal
 
         cant = -1
 
-        sql = "SELECT idServicio FROM Servicios WHERE Codigo_de_Servicio = " & Str(Val(cod)) & " AND idServicio <> " & SectionId & StringTable.ReadString(2027)
+        sql = "SELECT idServicio FROM Servicios WHERE Codigo_de_Servicio = " & Str(Val(cod)) & " AND idServicio <> " & ServiceId & StringTable.ReadString(2027)
 
         dtr = _database.ConsultaBD_DataTableReader(sql)
 
@@ -273,8 +273,8 @@ Partial Public Class frm_Principal
     ''' choosing a new section also counts as a change.
     ''' </summary>
     Private Sub EnterEditModeOnEnter(sender As Object, e As EventArgs) Handles txtnombre.TextChanged, txtcodigo.TextChanged, txtMargen.TextChanged, txtPrecio.TextChanged, txtImpuesto.TextChanged, txtDuracion.TextChanged, lblSeccionSeleccionada.TextChanged, txtSegundoImpuesto.TextChanged
-        If IsEditing Then
-            If HasChanges Then
+        If CanEdit Then
+            If TrackChanges Then
                 ModoCambios()
             End If
         End If
@@ -294,13 +294,13 @@ Partial Public Class frm_Principal
     End Sub
 
     ''' <summary>
-    ''' Cancel goes back to browse mode and shows the current grid row again. IsEditing is then
+    ''' Cancel goes back to browse mode and shows the current grid row again. CanEdit is then
     ''' reloaded from the colorizer's edit restriction for this form's name.
     ''' </summary>
     Private Sub OnFormLoad2(sender As Object, e As EventArgs) Handles cmdCancelar.Click
         ShowBrowseMode()
 
-        IsEditing = _colorizer.ObtenerRestriccionModificar(Me.Name)
+        CanEdit = _colorizer.ObtenerRestriccionModificar(Me.Name)
     End Sub
     Private Sub ShowBrowseMode()
         fm_boton.Visible = False
@@ -313,8 +313,8 @@ Partial Public Class frm_Principal
     ''' Same gate as EnterEditModeOnEnter, but no Handles clause is attached here.
     ''' </summary>
     Private Sub EnterEditModeOnLeave(sender As Object, e As EventArgs)
-        If IsEditing Then
-            If HasChanges Then
+        If CanEdit Then
+            If TrackChanges Then
                 ModoCambios()
             End If
         End If
@@ -322,16 +322,16 @@ Partial Public Class frm_Principal
 
 
     Private Sub EnterEditModeOnClick(sender As Object, e As EventArgs)
-        If IsEditing Then
-            If HasChanges Then
+        If CanEdit Then
+            If TrackChanges Then
                 ModoCambios()
             End If
         End If
     End Sub
 
     Private Sub EnterEditModeOnChange(sender As Object, e As EventArgs)
-        If IsEditing Then
-            If HasChanges Then
+        If CanEdit Then
+            If TrackChanges Then
                 ModoCambios()
             End If
         End If
@@ -339,7 +339,7 @@ Partial Public Class frm_Principal
 
     ''' <summary>
     ''' The duplicate check runs for every mode. Insert and Update go ahead only when no other
-    ''' record has this code. Only a successful insert reloads IsEditing.
+    ''' record has this code. Only a successful insert reloads CanEdit.
     ''' </summary>
     Private Sub SaveCurrentRecord(sender As Object, e As EventArgs) Handles cmdAceptar.Click
         Dim idServicio As Long
@@ -351,7 +351,7 @@ Partial Public Class frm_Principal
                     If guardar_datos() Then
                         ShowBrowseMode()
 
-                        IsEditing = _colorizer.ObtenerRestriccionModificar(Me.Name)
+                        CanEdit = _colorizer.ObtenerRestriccionModificar(Me.Name)
                     End If
                 Else
                     ' Names the service that already holds the typed code.
@@ -418,7 +418,7 @@ Partial Public Class frm_Principal
 
             ' Builds the values as a comma-separated list of single-quoted items in a fixed column
             ' order. Apostrophes in the code, name and image path are doubled.
-            sSQL = sSQL & "'" & SectionId & "',"
+            sSQL = sSQL & "'" & ServiceId & "',"
             sSQL = sSQL & "'" & Replace(txtcodigo.Text, "'", "''") & "',"
             sSQL = sSQL & "'" & Replace(txtnombre.Text, "'", "''") & "',"
             sSQL = sSQL & "'" & lblSeccionSeleccionada.Tag & "',"
@@ -443,20 +443,20 @@ Partial Public Class frm_Principal
             sSQL = sSQL & "'" & Replace(nombArchivo1, "'", "''") & "'"
 
             If _currentMode = "Insert" Then
-                _database.Insert_BD_Local("Servicios", sSQL, ServiceCode, IsLocalMode, "")
+                _database.Insert_BD_Local("Servicios", sSQL, MigrationCode, IsLocalMode, "")
             Else
                 If _currentMode = "Update" Then
-                    ' The update targets idServicio = SectionId. In local mode it also requires
-                    ' Desarrollo to match _imageName.
-                    _database.Update_BD_Local("Servicios", sSQL, ServiceCode, IsLocalMode, "idServicio = " & SectionId & IIf(IsLocalMode, " AND Desarrollo = '" & _imageName & "'", ""), True, 16, StringTable.ReadString(2571), "", RecordVersion)
+                    ' The update targets idServicio = ServiceId. In local mode it also requires
+                    ' Desarrollo to match _observaciones.
+                    _database.Update_BD_Local("Servicios", sSQL, MigrationCode, IsLocalMode, "idServicio = " & ServiceId & IIf(IsLocalMode, " AND Desarrollo = '" & _observaciones & "'", ""), True, 16, StringTable.ReadString(2571), "", CustomerCode)
                 End If
             End If
 
-            ' Reloads the grid, selects the row whose idServicio is SectionId, and shows it.
+            ' Reloads the grid, selects the row whose idServicio is ServiceId, and shows it.
             ' creado stays False only when ValidateFields rejects the input.
             cargarGridServicios()
 
-            Call BuscarEnGrid(SectionId, "", "idServicio", "", grid_Servicios)
+            Call BuscarEnGrid(ServiceId, "", "idServicio", "", grid_Servicios)
             MostrarServicio()
             creado = True
         End If

@@ -3,7 +3,7 @@
 ' ServicesBindingSource by Seccion. A click on a maintenance panel only records the chosen
 ' section in lblSeccionSeleccionada. Search and recover dialogs return "<>" or a code and
 ' description, which are then located in the grid before MostrarServicio shows the service. Edit
-' handlers share IsEditing and HasChanges, and call ModoCambios only when both are set.
+' handlers share CanEdit and TrackChanges, and call ModoCambios only when both are set.
 Partial Public Class frm_Principal
     Inherits System.Windows.Forms.Form
 
@@ -104,8 +104,8 @@ Partial Public Class frm_Principal
             If rgb.Length > 0 Then
                 picImagen.Tag = rgb
                 picImagen.BackColor = Dialogo.Color
-                If IsEditing = True Then
-                    If HasChanges Then ModoCambios()
+                If CanEdit = True Then
+                    If TrackChanges Then ModoCambios()
                 End If
             End If
         Else
@@ -115,13 +115,13 @@ Partial Public Class frm_Principal
 
 
     Private Sub SaveServiceData()
-        ' The DELETE text targets the current service (idServicio = SectionId). It is handed to
+        ' The DELETE text targets the current service (idServicio = ServiceId). It is handed to
         ' Update_BD_Local with the same WHERE clause, which keeps a copy for Recuperar, and the
         ' services grid is reloaded before MostrarServicio so the display matches the stored data.
-        Dim sqlClausule As String = "DELETE FROM Servicios WHERE idServicio = " & SectionId & ";"
+        Dim sqlClausule As String = "DELETE FROM Servicios WHERE idServicio = " & ServiceId & ";"
 
 
-        _database.Update_BD_Local("Servicios", sqlClausule, ServiceCode, IsLocalMode, " WHERE idServicio = " & SectionId, True, 17, "", "", RecordVersion)
+        _database.Update_BD_Local("Servicios", sqlClausule, MigrationCode, IsLocalMode, " WHERE idServicio = " & ServiceId, True, 17, "", "", CustomerCode)
         Me.cargarGridServicios()
         MostrarServicio()
 
@@ -395,17 +395,17 @@ Partial Public Class frm_Principal
 
     ''' <summary>
     ''' Shared change handler pattern: a change switches the form into changes mode only while
-    ''' editing with HasChanges already set.
+    ''' editing with TrackChanges already set.
     ''' </summary>
     Private Sub OnServiceValueChanged(sender As Object, e As EventArgs)
-        If IsEditing = True Then
-            If HasChanges Then ModoCambios()
+        If CanEdit = True Then
+            If TrackChanges Then ModoCambios()
         End If
     End Sub
 
     Private Sub OnPriceChanged(sender As Object, e As EventArgs) Handles chMostrarEnCaja.CheckedChanged
-        If IsEditing = True Then
-            If HasChanges Then ModoCambios()
+        If CanEdit = True Then
+            If TrackChanges Then ModoCambios()
         End If
     End Sub
 
@@ -444,20 +444,20 @@ Partial Public Class frm_Principal
     End Sub
 
     Private Sub OnDescriptionChanged(sender As Object, e As EventArgs)
-        If IsEditing = True Then
-            If HasChanges Then ModoCambios()
+        If CanEdit = True Then
+            If TrackChanges Then ModoCambios()
         End If
     End Sub
 
     Private Sub OnActiveChanged(sender As System.Object, e As System.EventArgs) Handles lblPos.TextChanged
-        If IsEditing = True Then
-            If HasChanges Then ModoCambios()
+        If CanEdit = True Then
+            If TrackChanges Then ModoCambios()
         End If
     End Sub
 
     Private Sub OnOrderChanged(sender As Object, e As EventArgs)
-        If IsEditing = True Then
-            If HasChanges Then ModoCambios()
+        If CanEdit = True Then
+            If TrackChanges Then ModoCambios()
         End If
     End Sub
 

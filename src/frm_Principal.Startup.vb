@@ -79,8 +79,8 @@ Partial Class frm_Principal
             If archivo.Length > 0 Then
                 picImagenTPV.Tag = archivo
                 picImagenTPV.Load(archivo)
-                If IsEditing Then
-                    If HasChanges Then ModoCambios()
+                If CanEdit Then
+                    If TrackChanges Then ModoCambios()
                 End If
             End If
         End If
@@ -91,8 +91,8 @@ Partial Class frm_Principal
     End Sub
 
     Private Sub OnClearPhotoClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdQuitarImagen.Click
-        If IsEditing Then
-            If HasChanges Then
+        If CanEdit Then
+            If TrackChanges Then
                 picImagenTPV.Image = Nothing
                 picImagenTPV.Tag = ""
                 ModoCambios()
@@ -117,16 +117,16 @@ Partial Class frm_Principal
     End Property
 
     Public Sub lanzarPrincipal()
-        HasChanges = False
+        TrackChanges = False
         InitializeComponent()
-        HasChanges = True
+        TrackChanges = True
         _colorizer = New Utilidades.Colorear(Connection, _applicationTitle, _appPath, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & Resources.StringTable.ReadString(3684) & Me.GetType().ToString())
         _colorizer.ColorearFormulario(Me)
         _resizer.ObtenerDimensiones(_formWidth, _formHeight)
         _resizer.CambiarTamaño(Me, Me.Width, Me.Height, _formWidth, _formHeight, True)
         _formWidth = Me.Width
         _formHeight = Me.Height
-        IsEditing = _colorizer.ObtenerRestriccionModificar(Me.Name)
+        CanEdit = _colorizer.ObtenerRestriccionModificar(Me.Name)
     End Sub
 
     Public Sub AbroConexionInformes()

@@ -3,10 +3,10 @@ Partial Class frm_Principal
     Inherits System.Windows.Forms.Form
 
     Private _licenseChecker As Utilidades.Utilidades1
-    Private _isLanguageChanging As Boolean
-    Private _selectedCode As String
+    Private _verSegundoImpuesto As Boolean
+    Private _margenAuto As String
     Private _database As Utilidades.ConexionBD
-    Private SectionId As Long
+    Private ServiceId As Long
     Private _currentMode As String
     Private ButtonBorderColor As System.Drawing.Color
     Friend WithEvents objpanel_Secc As PanelTactil.ObjetoPanel
@@ -20,7 +20,7 @@ Partial Class frm_Principal
     Private _formWidth As Double
     Private _formHeight As Double
     Private _imagesPath As String
-    Private _customerCode As String
+    Private _customerNif As String
     Private _descriptionText As String
     Private _languages As Utilidades.Idiomas
     Private Shared _instance As frm_Principal

@@ -13,8 +13,8 @@ Partial Public Class frm_Principal
 #Region "Declaraciones"
 
     Dim _isSaving As Boolean = False
-    Dim _isEditing As Boolean = False
-    Dim _isNewRecord As Boolean = False
+    Dim _mostrarHuerfanos As Boolean = False
+    Dim _modificarDisHijos As Boolean = False
     ''' <summary>
     ''' Default number of decimals for FormatNumber, replaced by the value CargarDatosIniciales
     ''' reads.
@@ -22,15 +22,15 @@ Partial Public Class frm_Principal
     Dim DecimalDigits As Integer = 2
     Dim _dataSet As New DataSet
     Dim IsLocalMode As Boolean = False
-    Dim ServiceCode As String = ""
+    Dim MigrationCode As String = ""
     ''' <summary>
     ''' Stays -1 when no customer matches the NIF lookup in CargarDatosIniciales.
     ''' </summary>
-    Dim RecordVersion As Long = -1
+    Dim CustomerCode As Long = -1
     Dim _lastSearchText As String = ""
-    Dim IsEditing As Boolean = True
-    Dim HasChanges As Boolean = True
-    Dim _imageName As String = ""
+    Dim CanEdit As Boolean = True
+    Dim TrackChanges As Boolean = True
+    Dim _observaciones As String = ""
     Dim CurrentSection As String = -1
     Dim ServicesBindingSource As New BindingSource
     Dim _initialVariables As New Utilidades.VariablesIniciales
@@ -47,7 +47,7 @@ Partial Public Class frm_Principal
 
         ' The two strings are joined with no separator, so "A" and "B" give "AB", which is later
         ' matched against Clientes.NIF.
-        _customerCode = _applicationTitle & _appPath
+        _customerNif = _applicationTitle & _appPath
         '**************  PARA QUE ABRA LAS BBDD      ********************
         AbroConexionInformes()
         _descriptionText = obtenerNombreBD()
@@ -60,7 +60,7 @@ Partial Public Class frm_Principal
 
         '**************  PARA QUE ABRA LAS BBDD      ********************
         Call ObtenerDisco_Procesador(_applicationTitle, _appPath)
-        _customerCode = _applicationTitle & _appPath
+        _customerNif = _applicationTitle & _appPath
         AbroConexionInformes()
         ChooseDatabase()
         _descriptionText = obtenerNombreBD()
@@ -73,28 +73,28 @@ Partial Public Class frm_Principal
     Public Sub CargarDatosMigracion()
         ' The flags are reset first, so they stay False and "" when Empresa has no row or imagen
         ' is null.
-        ServiceCode = ""
+        MigrationCode = ""
         IsLocalMode = False
         Dim drTodos As DataTableReader = _database.ConsultaBD_DataTableReader("Select imagen from Empresa")
         If drTodos.Read() Then
             If IsDBNull(drTodos("imagen")) Then
                 IsLocalMode = False
-                ServiceCode = ""
+                MigrationCode = ""
             Else
                 ' These are separate Ifs, not ElseIf, but the three values are exact and distinct,
                 ' so at most one applies; any other text keeps the defaults. For example, "NO"
-                ' gives IsLocalMode True and ServiceCode "NO".
+                ' gives IsLocalMode True and MigrationCode "NO".
                 If drTodos("imagen") = "" Then
                     IsLocalMode = False
-                    ServiceCode = ""
+                    MigrationCode = ""
                 End If
                 If drTodos("imagen") = "NO" Then
                     IsLocalMode = True
-                    ServiceCode = drTodos("imagen")
+                    MigrationCode = drTodos("imagen")
                 End If
                 If drTodos("imagen") = "SI|" Then
                     IsLocalMode = True
-                    ServiceCode = drTodos("imagen")
+                    MigrationCode = drTodos("imagen")
                 End If
             End If
         End If
@@ -128,7 +128,7 @@ Partial Public Class frm_Principal
         Call MostrarServicio()
         ' The second-tax label and box appear only when ver_segundo_impuesto in PARAMETROS is
         ' true.
-        If _isLanguageChanging = True Then
+        If _verSegundoImpuesto = True Then
             Label8.Visible = True
             txtSegundoImpuesto.Visible = True
             Label7.Visible = True
@@ -151,21 +151,21 @@ Partial Public Class frm_Principal
         Dim drTodos As DataTableReader = _database.ConsultaBD_DataTableReader("SELECT * FROM Configuracion")
         If drTodos.Read() Then
             ' Any nonzero value means True, so 0 gives False and 1 or -1 gives True.
-            _isNewRecord = IIf(drTodos("Modificar_Dis_Hijos") = 0, False, True)
-            _isEditing = IIf(drTodos("Mostrar_Huerfanos") = 0, False, True)
+            _modificarDisHijos = IIf(drTodos("Modificar_Dis_Hijos") = 0, False, True)
+            _mostrarHuerfanos = IIf(drTodos("Mostrar_Huerfanos") = 0, False, True)
         End If
         drTodos = _database.ConsultaBD_DataTableReader("SELECT Decimales_Precio,ver_segundo_impuesto,Margen_AutoCalculo,Margen_Auto,ImagenFondo,ImagenCaja,Color_Ventana FROM PARAMETROS")
         If drTodos.Read() Then
             ' A null value gives zero decimals, so prices display as whole numbers.
             DecimalDigits = IIf(IsDBNull(drTodos("Decimales_Precio")), 0, drTodos("Decimales_Precio"))
-            _isLanguageChanging = drTodos("ver_segundo_impuesto")
-            _selectedCode = IIf(IsDBNull(drTodos("Margen_Auto")), "", drTodos("Margen_Auto"))
+            _verSegundoImpuesto = drTodos("ver_segundo_impuesto")
+            _margenAuto = IIf(IsDBNull(drTodos("Margen_Auto")), "", drTodos("Margen_Auto"))
         End If
         ' Single quotes are doubled so the code stays one SQL literal, e.g. O'Neil becomes
         ' O''Neil.
-        drTodos = _database.ConsultaBD_DataTableReader("SELECT Codigo_de_Cliente From Clientes WHERE NIF='" & Replace(_customerCode, "'", "''") & "'")
+        drTodos = _database.ConsultaBD_DataTableReader("SELECT Codigo_de_Cliente From Clientes WHERE NIF='" & Replace(_customerNif, "'", "''") & "'")
         If drTodos.Read() Then
-            RecordVersion = drTodos("Codigo_de_Cliente")
+            CustomerCode = drTodos("Codigo_de_Cliente")
 
         End If
     End Sub
@@ -192,14 +192,14 @@ Partial Public Class frm_Principal
     End Sub
 
     Public Sub MostrarServicio()
-        ' HasChanges is False while the controls are filled and becomes True only after the whole
+        ' TrackChanges is False while the controls are filled and becomes True only after the whole
         ' row is copied.
-        HasChanges = False
+        TrackChanges = False
 
         ClearFields()
 
         Dim cont As Long
-        ' With an empty grid the method returns after ClearFields, leaving HasChanges False.
+        ' With an empty grid the method returns after ClearFields, leaving TrackChanges False.
         If grid_Servicios.RowCount = 0 Then
             Exit Sub
         Else
@@ -212,7 +212,7 @@ Partial Public Class frm_Principal
         End If
         With grid_Servicios.Rows(cont)
 
-            SectionId = .Cells("idServicio").Value
+            ServiceId = .Cells("idServicio").Value
 
             txtcodigo.Text = IIf(IsDBNull(.Cells("codigo_de_servicio").Value), "", .Cells("codigo_de_servicio").Value)
             txtnombre.Text = IIf(IsDBNull(.Cells("nombre_de_servicio").Value), "", .Cells("nombre_de_servicio").Value)
@@ -261,11 +261,11 @@ Partial Public Class frm_Principal
 
             ' A null position shows as "0".
             lblPos.Text = IIf(IsDBNull(.Cells("posicion_imagen").Value), "0", .Cells("posicion_imagen").Value)
-            _imageName = IIf(IsDBNull(.Cells("observaciones").Value), "", .Cells("observaciones").Value)
+            _observaciones = IIf(IsDBNull(.Cells("observaciones").Value), "", .Cells("observaciones").Value)
 
 
         End With
-        HasChanges = True
+        TrackChanges = True
         ' Clearing the mode after the copy leaves the screen in its plain viewing state.
         _currentMode = ""
     End Sub

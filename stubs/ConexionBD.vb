@@ -38,7 +38,7 @@ Namespace Utilidades
             Ejecutar("INSERT INTO " & tabla & " (" & String.Join(",", columnas) & ") VALUES (" & String.Join(",", marcas) & ")", datos)
         End Sub
 
-        Public Sub Update_BD_Local(tabla As String, valores As String, codigoMigracion As String, local As Boolean, donde As String, guardar As Boolean, numero As Integer, texto1 As String, texto2 As String, version As Long)
+        Public Sub Update_BD_Local(tabla As String, valores As String, codigoMigracion As String, local As Boolean, donde As String, guardar As Boolean, numero As Integer, texto1 As String, texto2 As String, codigoCliente As Long)
             Dim sentencia As String = valores.TrimStart()
             If Regex.IsMatch(sentencia, "^(DELETE|UPDATE|INSERT)\s", RegexOptions.IgnoreCase) Then
                 If guardar AndAlso sentencia.StartsWith("DELETE", StringComparison.OrdinalIgnoreCase) Then
