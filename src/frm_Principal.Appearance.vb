@@ -104,7 +104,7 @@ Partial Public Class frm_Principal
         LblInfo_Zoom4.Visible = False
     End Sub
 
-    Private Sub HandleEmptyEventA(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles fr_Zoom4.Click
+    Private Sub OnZoom4Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles fr_Zoom4.Click
 
     End Sub
 
@@ -125,7 +125,7 @@ Partial Public Class frm_Principal
         _colorizer.ColorearFormulario(Me)
     End Sub
 
-    Private Sub HandleEmptyEventB(ByVal sender As Object, ByVal e As System.EventArgs) Handles fr_Zoom3.Click
+    Private Sub OnZoom3Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles fr_Zoom3.Click
 
 
     End Sub

@@ -272,7 +272,7 @@ Partial Public Class frm_Principal
     ''' Edit mode starts only when both flags are true. The section label is in the list, so
     ''' choosing a new section also counts as a change.
     ''' </summary>
-    Private Sub EnterEditModeOnEnter(sender As Object, e As EventArgs) Handles txtnombre.TextChanged, txtcodigo.TextChanged, txtMargen.TextChanged, txtPrecio.TextChanged, txtImpuesto.TextChanged, txtDuracion.TextChanged, lblSeccionSeleccionada.TextChanged, txtSegundoImpuesto.TextChanged
+    Private Sub EnterEditModeOnTextChanged(sender As Object, e As EventArgs) Handles txtnombre.TextChanged, txtcodigo.TextChanged, txtMargen.TextChanged, txtPrecio.TextChanged, txtImpuesto.TextChanged, txtDuracion.TextChanged, lblSeccionSeleccionada.TextChanged, txtSegundoImpuesto.TextChanged
         If CanEdit Then
             If TrackChanges Then
                 ModoCambios()
@@ -297,7 +297,7 @@ Partial Public Class frm_Principal
     ''' Cancel goes back to browse mode and shows the current grid row again. CanEdit is then
     ''' reloaded from the colorizer's edit restriction for this form's name.
     ''' </summary>
-    Private Sub OnFormLoad2(sender As Object, e As EventArgs) Handles cmdCancelar.Click
+    Private Sub CancelEdit(sender As Object, e As EventArgs) Handles cmdCancelar.Click
         ShowBrowseMode()
 
         CanEdit = _colorizer.ObtenerRestriccionModificar(Me.Name)
@@ -310,7 +310,7 @@ Partial Public Class frm_Principal
     End Sub
 
     ''' <summary>
-    ''' Same gate as EnterEditModeOnEnter, but no Handles clause is attached here.
+    ''' Same gate as EnterEditModeOnTextChanged, but no Handles clause is attached here.
     ''' </summary>
     Private Sub EnterEditModeOnLeave(sender As Object, e As EventArgs)
         If CanEdit Then
@@ -373,10 +373,10 @@ Partial Public Class frm_Principal
                 End If
 
 
-            ' Delete does not look at the duplicate result. It calls SaveServiceData and then
+            ' Delete does not look at the duplicate result. It calls DeleteCurrentService and then
             ' returns to browse mode.
             Case "Delete"
-                SaveServiceData()
+                DeleteCurrentService()
 
 
                 ShowBrowseMode()

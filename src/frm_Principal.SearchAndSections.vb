@@ -99,7 +99,7 @@ Partial Public Class frm_Principal
         If Dialogo.ShowDialog = DialogResult.OK Then
             ' ToArgb returns a signed Integer, which is stored here as its decimal text. For
             ' example, opaque blue is FF0000FF, stored as "-16776961". This is the same form that
-            ' CrearObjetoPanel parses from a section's FourthValue.
+            ' CrearObjetoPanel parses from a section's ColorArgb.
             Dim rgb As String = Dialogo.Color.ToArgb()
             If rgb.Length > 0 Then
                 picImagen.Tag = rgb
@@ -114,7 +114,7 @@ Partial Public Class frm_Principal
 
 
 
-    Private Sub SaveServiceData()
+    Private Sub DeleteCurrentService()
         ' The DELETE text targets the current service (idServicio = ServiceId). It is handed to
         ' Update_BD_Local with the same WHERE clause, which keeps a copy for Recuperar, and the
         ' services grid is reloaded before MostrarServicio so the display matches the stored data.
@@ -204,9 +204,6 @@ Partial Public Class frm_Principal
             oFila = New SectionRecord(tr(1).ToString, tr(5).ToString, tr(6).ToString, tr(4).ToString, tr(2).ToString)
 
 
-            objpanel_Secc = New PanelTactil.ObjetoPanel
-            objpanel_Secc_Mto = New PanelTactil.ObjetoPanel
-
             ' The main list starts its counter after the "all" button, but the maintenance list
             ' does not, so its index is one lower. For the first record, the main button gets 1
             ' Mod 4 = 1 (fr_Zoom3) and the maintenance button gets 0 (fr_Zoom4), unless the record
@@ -245,14 +242,12 @@ Partial Public Class frm_Principal
 
         Dim c As Integer
 
-        _Panel = New PanelTactil.ObjetoPanel
-
         _Panel.VisibleLabel = False
 
         ' A stored colour is read as an integer ARGB value and forced to alpha 255, so the button
         ' is always opaque. Without a stored colour, the palette below is cycled.
-        If oFila.FourthValue.Length > 0 Then
-            _Panel.ColorBoton = System.Drawing.Color.FromArgb(255, System.Drawing.Color.FromArgb(oFila.FourthValue))
+        If oFila.ColorArgb.Length > 0 Then
+            _Panel.ColorBoton = System.Drawing.Color.FromArgb(255, System.Drawing.Color.FromArgb(oFila.ColorArgb))
         Else
             c = i Mod 4
             _Panel.ColorBoton = GetZoomColor(c)
@@ -262,7 +257,7 @@ Partial Public Class frm_Principal
         _Panel.ColorLetraLabel = Me.lblTitulo.ForeColor
         _Panel.ModoTamañoImagenPictureBox = PictureBoxSizeMode.StretchImage
         _Panel.FuenteTextoBoton = New Font("Century Gothic", tamLetra, FontStyle.Bold)
-        _Panel.TextoBoton = oFila.SecondValue
+        _Panel.TextoBoton = oFila.SectionName
         _Panel.Anchor = AnchorStyles.Top + AnchorStyles.Bottom + AnchorStyles.Left + AnchorStyles.Right
         _Panel.Valor = oFila
 
@@ -298,7 +293,7 @@ Partial Public Class frm_Principal
 
     Private Sub SectionButtonClick(ByVal sender As Object, ByVal Valor As Object)
 
-        Dim Panel As New PanelTactil.ObjetoPanel
+        Dim Panel As PanelTactil.ObjetoPanel
         ' The panel control passes the clicked ObjetoPanel as Valor, and its own Valor holds the
         ' SectionRecord or Nothing.
         Panel = CType(Valor, PanelTactil.ObjetoPanel)
@@ -312,11 +307,11 @@ Partial Public Class frm_Principal
             Dim oFila As SectionRecord
 
             oFila = CType(Panel.Valor, SectionRecord)
-            ' FirstValue is put directly into the Seccion filter expression, so it must be text
+            ' SectionCode is put directly into the Seccion filter expression, so it must be text
             ' that the filter can compare with that column.
-            sqlSeccionSeleccionada = oFila.FirstValue
+            sqlSeccionSeleccionada = oFila.SectionCode
 
-            Me.lblSeccion.Text = oFila.SecondValue
+            Me.lblSeccion.Text = oFila.SectionName
         End If
 
         Me.CurrentSection = sqlSeccionSeleccionada
@@ -326,7 +321,7 @@ Partial Public Class frm_Principal
     End Sub
     Private Sub MaintenanceSectionSelected(ByVal sender As Object, ByVal Valor As Object)
 
-        Dim Panel As New PanelTactil.ObjetoPanel
+        Dim Panel As PanelTactil.ObjetoPanel
         Panel = CType(Valor, PanelTactil.ObjetoPanel)
 
         If Panel.Valor Is Nothing Then
@@ -337,9 +332,9 @@ Partial Public Class frm_Principal
             Dim oFila As SectionRecord
 
             oFila = CType(Panel.Valor, SectionRecord)
-            Me.lblSeccionSeleccionada.Tag = oFila.FirstValue
+            Me.lblSeccionSeleccionada.Tag = oFila.SectionCode
 
-            Me.lblSeccionSeleccionada.Text = oFila.SecondValue
+            Me.lblSeccionSeleccionada.Text = oFila.SectionName
         End If
 
     End Sub
@@ -403,7 +398,7 @@ Partial Public Class frm_Principal
         End If
     End Sub
 
-    Private Sub OnPriceChanged(sender As Object, e As EventArgs) Handles chMostrarEnCaja.CheckedChanged
+    Private Sub OnShowAtTillChanged(sender As Object, e As EventArgs) Handles chMostrarEnCaja.CheckedChanged
         If CanEdit = True Then
             If TrackChanges Then ModoCambios()
         End If
@@ -411,7 +406,7 @@ Partial Public Class frm_Principal
 
     Private Sub NextPositionClick(sender As Object, e As EventArgs) Handles bt_botonSig.Click
         ' Val reads the leading number of the label, so empty or non-numeric text counts as 0.
-        ' Because lblPos.TextChanged is handled by OnActiveChanged, paging also counts as a change
+        ' Because lblPos.TextChanged is handled by OnPositionChanged, paging also counts as a change
         ' while editing.
         Me.lblPos.Text = Val(Me.lblPos.Text) + 1
         bt_botonAnt.Visible = True
@@ -449,7 +444,7 @@ Partial Public Class frm_Principal
         End If
     End Sub
 
-    Private Sub OnActiveChanged(sender As System.Object, e As System.EventArgs) Handles lblPos.TextChanged
+    Private Sub OnPositionChanged(sender As System.Object, e As System.EventArgs) Handles lblPos.TextChanged
         If CanEdit = True Then
             If TrackChanges Then ModoCambios()
         End If

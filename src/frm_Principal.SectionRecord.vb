@@ -12,23 +12,23 @@ Partial Public Class frm_Principal
         ''' Each argument is stored as given, with no checks, so Nothing or empty strings come back
         ''' unchanged from the matching property.
         ''' </summary>
-        Public Sub New(ByVal sFirstValue As String, ByVal sSecondValue As String, ByVal sThirdValue As String, ByVal sFourthValue As String, ByVal sFifthValue As String)
-            _firstValue = sFirstValue
-            _secondValue = sSecondValue
+        Public Sub New(ByVal sSectionCode As String, ByVal sSectionName As String, ByVal sThirdValue As String, ByVal sColorArgb As String, ByVal sFifthValue As String)
+            _sectionCode = sSectionCode
+            _sectionName = sSectionName
             _thirdValue = sThirdValue
-            _fourthValue = sFourthValue
+            _colorArgb = sColorArgb
             _fifthValue = sFifthValue
         End Sub
 
-        Public ReadOnly Property FirstValue() As String
+        Public ReadOnly Property SectionCode() As String
             Get
-                Return _firstValue
+                Return _sectionCode
             End Get
         End Property
 
-        Public ReadOnly Property SecondValue() As String
+        Public ReadOnly Property SectionName() As String
             Get
-                Return _secondValue
+                Return _sectionName
             End Get
         End Property
 
@@ -38,9 +38,9 @@ Partial Public Class frm_Principal
             End Get
         End Property
 
-        Public ReadOnly Property FourthValue() As String
+        Public ReadOnly Property ColorArgb() As String
             Get
-                Return _fourthValue
+                Return _colorArgb
             End Get
         End Property
 
@@ -53,10 +53,10 @@ Partial Public Class frm_Principal
         ''' <summary>
         ''' These back the five properties in order, and the constructor assigns each of them once.
         ''' </summary>
-        Private _firstValue As String
-        Private _secondValue As String
+        Private _sectionCode As String
+        Private _sectionName As String
         Private _thirdValue As String
-        Private _fourthValue As String
+        Private _colorArgb As String
         Private _fifthValue As String
     End Class
 End Class

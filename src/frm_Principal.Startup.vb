@@ -40,7 +40,7 @@ Partial Class frm_Principal
         End If
     End Function
 
-    Private Function QueryValue(ByVal id As String) As Object
+    Private Function GetSectionName(ByVal id As String) As Object
         Dim valor As String = ""
         Dim lector As System.Data.DataTableReader = _database.ConsultaBD_DataTableReader(Resources.StringTable.ReadString(3366) & id)
         If lector.Read() Then valor = CStr(lector(Resources.StringTable.ReadString(1142)))
@@ -100,7 +100,7 @@ Partial Class frm_Principal
         End If
     End Sub
 
-    Private Sub OnFormLoadShowAssemblyName(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImagenTitulo.Click
+    Private Sub ShowAssemblyName(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImagenTitulo.Click
         lblDll.Text = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
         lblDll.Visible = True
     End Sub

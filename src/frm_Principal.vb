@@ -218,7 +218,7 @@ Partial Public Class frm_Principal
             txtnombre.Text = IIf(IsDBNull(.Cells("nombre_de_servicio").Value), "", .Cells("nombre_de_servicio").Value)
             ' With DecimalDigits 2, a price of 12.5 shows as "12.50" and a null shows as "0.00".
             txtPrecio.Text = FormatNumber(IIf(IsDBNull(.Cells("precio_de_servicio").Value), "0", .Cells("precio_de_servicio").Value), DecimalDigits)
-            lblSeccionSeleccionada.Text = If(IsDBNull(.Cells("Seccion").Value), "No Asignado", QueryValue(.Cells("Seccion").Value))
+            lblSeccionSeleccionada.Text = If(IsDBNull(.Cells("Seccion").Value), "No Asignado", GetSectionName(.Cells("Seccion").Value))
             ' The Tag keeps the section code as text, as the section pick does, or "0" when none
             ' is assigned, while the label shows text.
             lblSeccionSeleccionada.Tag = IIf(IsDBNull(.Cells("Seccion").Value), "0", CStr(.Cells("Seccion").Value))
