@@ -24,9 +24,6 @@ Partial Public Class frm_Principal
     Inherits System.Windows.Forms.Form
 
 
-#Region "Declaraciones"
-#End Region
-
     ''' <summary>
     ''' Opens the regional settings form without blocking this one, so it works against the same
     ''' connection and paths.

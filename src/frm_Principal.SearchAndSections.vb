@@ -383,7 +383,7 @@ Partial Public Class frm_Principal
             DataGridView.DataSource = BindingSource.DataSource
             Return BindingSource.Count
         Catch ex As Exception
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Critical)
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
         Return 0
     End Function
